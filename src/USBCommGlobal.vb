@@ -101,6 +101,7 @@ Module USBCommGlobal
     Friend Function WriteUSBString(ByVal strOutput As String) As Integer
         ' The byte count written comes back as the function result.
         FT_Status = FT_Write_String(FT_CurrentHandle(gintCurrentDeviceNo), strOutput, Len(strOutput), WriteUSBString)
+        If gflagCommLogging Then CommLogWrite("Send: " & strOutput)
         If FT_Status <> FT_OK Then
             MessageBox.Show("WriteUSBString!", "MFM Software for TCO testing", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End If
@@ -221,6 +222,38 @@ Module USBCommGlobal
         End Try
 
     End Sub
+
+    ''' <summary>
+    ''' Takes the MFM 2000 reply :MEAS:SPECT rms;highest;its Hz;second;its Hz;295 codes into band 1
+    ''' of the current position of gclsCurrentMeasurement.
+    ''' </summary>
+    Friend Sub Read2000GlobalMessage(ByVal strMessage As String)
+        Dim strFields() As String
+        Dim strCodes() As String
+        Dim intLoop As Integer
+
+        If Not strMessage.StartsWith(":MEAS:SPECT ") Then Exit Sub
+        strFields = Split(Mid(strMessage, 13), ";")
+        strCodes = Split(strFields(5), ",")
+        With gclsCurrentMeasurement
+            .RMSValue(gintCurrentViewPositionNo, 1) = DeviceNumber(strFields(0))
+            .HighValue(gintCurrentViewPositionNo, 1) = DeviceNumber(strFields(1))
+            .FreqHiValue(gintCurrentViewPositionNo, 1) = DeviceNumber(strFields(2))
+            .SecondValue(gintCurrentViewPositionNo, 1) = DeviceNumber(strFields(3))
+            .FreqSecondValue(gintCurrentViewPositionNo, 1) = DeviceNumber(strFields(4))
+            For intLoop = 1 To 295
+                .MeasValue(gintCurrentViewPositionNo, 1, intLoop) = CInt(strCodes(intLoop - 1))
+            Next
+            .MeasPositionDate(gintCurrentViewPositionNo) = Now
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' A number sent by the meter, with "." as its decimal point.
+    ''' </summary>
+    Private Function DeviceNumber(ByVal strNumber As String) As Single
+        Return CSng(Replace(strNumber, ".", DecimalSeparator()))
+    End Function
 
     Friend Function Checksum(ByVal strText As String) As Byte
         Dim idx As Integer

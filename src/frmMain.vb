@@ -336,9 +336,9 @@ Friend Class frmMain
                     MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.No Then
                     Exit Sub
                 End If
-                If Not (gfrmMeasMFM3000Search Is Nothing) Then
-                    gfrmMeasMFM3000Search.Close()
-                    gfrmMeasMFM3000Search = Nothing
+                If Not (gfrmMeasTCOTestSearch Is Nothing) Then
+                    gfrmMeasTCOTestSearch.Close()
+                    gfrmMeasTCOTestSearch = Nothing
                 End If
                 If Not (gfrmMeasurementTCOTest Is Nothing) Then
                     gfrmMeasurementTCOTest.Close()
