@@ -27,7 +27,9 @@ Friend Class frmInfo
 #End Region
 
     Private Sub frmInfo_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-        lblProduct.Text = Application.ProductName & vbCrLf & "Version " & Application.ProductVersion
+        Dim asmInfo As New ApplicationServices.AssemblyInfo(GetType(frmInfo).Assembly)
+
+        lblProduct.Text = asmInfo.ProductName & vbCrLf & "Version " & asmInfo.Version.ToString
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click

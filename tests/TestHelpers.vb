@@ -64,6 +64,41 @@ Module TestHelpers
         Return fncDone()
     End Function
 
+    ''' <summary>
+    ''' Prints the document as its PrintDocument raises its events, each page onto a bitmap of its own
+    ''' (no printer is installed here), with margins from 100 to 1000 down the page.
+    ''' </summary>
+    Friend Function PrintPages(ByVal pdocPrint As Printing.PrintDocument) As Bitmap()
+        Dim bmpPages As New List(Of Bitmap)
+        Dim pageArgs As Printing.PrintPageEventArgs
+
+        RaiseProtected(pdocPrint, "OnBeginPrint", New Printing.PrintEventArgs)
+        Do
+            bmpPages.Add(New Bitmap(850, 1100))
+            pageArgs = New Printing.PrintPageEventArgs(Graphics.FromImage(bmpPages.Last), New Rectangle(100, 100, 650, 900), _
+                                                       New Rectangle(0, 0, 850, 1100), pdocPrint.DefaultPageSettings)
+            pageArgs.Graphics.Clear(Color.White)
+            RaiseProtected(pdocPrint, "OnPrintPage", pageArgs)
+        Loop While pageArgs.HasMorePages
+        Return bmpPages.ToArray
+    End Function
+
+    Private Sub RaiseProtected(ByVal pdocPrint As Printing.PrintDocument, ByVal strMethod As String, ByVal objArgs As Object)
+        GetType(Printing.PrintDocument).GetMethod(strMethod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pdocPrint, {objArgs})
+    End Sub
+
+    ''' <summary>
+    ''' Whether anything but white was drawn between the two heights.
+    ''' </summary>
+    Friend Function HasInk(ByVal bmpPage As Bitmap, ByVal intTop As Integer, ByVal intBottom As Integer) As Boolean
+        For intY As Integer = intTop To intBottom - 1
+            For intX As Integer = 0 To bmpPage.Width - 1
+                If bmpPage.GetPixel(intX, intY).ToArgb <> Color.White.ToArgb Then Return True
+            Next
+        Next
+        Return False
+    End Function
+
     Friend Function LogText(ByVal strName As String) As String
         Dim strFile As String = IO.Path.Combine(Application.StartupPath, strName)
 
