@@ -6,10 +6,7 @@ Namespace ADODB
         adEmpty = 0
         adInteger = 3
         adSingle = 4
-        adDouble = 5
         adDate = 7
-        adBoolean = 11
-        adVarWChar = 202
         adLongVarWChar = 203
     End Enum
 
@@ -88,9 +85,6 @@ Namespace ADODB
         Private mNames As String() = {}
         Private mRows As New List(Of Object())
         Private mPosition As Integer
-
-        Public Sub New()
-        End Sub
 
         ' Reads all rows, converting values to the types Jet would give.
         Friend Sub New(ByVal Reader As SqliteDataReader)
