@@ -7,10 +7,11 @@ Public Class OptionsTests
         Using frm As New frmMain
             frm.Show()
             frm.mnuFileApplicant.PerformClick()
+            gfrmApplicant.txtName.Text = "Earlier name"
+            gfrmApplicant.btnSave.PerformClick()
             gfrmApplicant.txtName.Text = "Display AB"
             gfrmApplicant.txtAddress.Text = "Main Street 1"
             gfrmApplicant.txtContact.Text = "A. Person"
-            gfrmApplicant.btnSave.PerformClick()
             gfrmApplicant.btnSave.PerformClick()
             gfrmApplicant.btnClose.PerformClick()
             frm.mnuFileApplicant.PerformClick()
