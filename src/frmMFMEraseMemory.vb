@@ -87,7 +87,8 @@ Friend Class frmMFMEraseMemory
         Static flagCommandConfirmed As Boolean
 
         ' Stopped during the tick so that ticks cannot run again while a message box from this
-        ' tick is open. Re-enabling at the end restarts the 10 ms interval.
+        ' tick is open. Re-enabling at the end restarts the 10 ms interval; a tick that closes the form
+        ' leaves it stopped.
         tmrEraseMemory.Enabled = False
 
         MFM_USB_CommunicationTimer()
@@ -109,6 +110,7 @@ Friend Class frmMFMEraseMemory
             'Erase complete close the form
             Me.Close()
             gfrmMFMEraseMemory = Nothing
+            Exit Sub
         End If
 
         ' Undoes the wait cursor set in Load.

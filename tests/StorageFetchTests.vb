@@ -72,6 +72,20 @@ Public Class StorageFetchTests
     End Sub
 
     <Fact>
+    Public Sub AnImportAfterTheEraseInTheSameRunWritesTheNewSpectraAndEnds()
+        Using frm As frmMain = StartLicensed()
+            AnswerMessageBoxes(DialogResult.Yes)
+            frm.mnuFileConfigEraseUSBDevice.PerformClick()
+            Assert.True(WaitFor(Function() gfrmMFMEraseMemory Is Nothing))
+            WriteDeviceFile("SERIAL M3", "STORED 2;2026-03-04 05:06:07;" & Spectrum())
+            frm.mnuFileImportFromInstrument.PerformClick()
+            Assert.True(WaitFor(Function() Not gclsMFMStorageFetch.InProgress))
+            Assert.Equal({"1;2;2026-03-04 05:06:07;" & Spectrum()}, IO.File.ReadAllLines(IO.Directory.GetFiles(mstrStoragePath).Single))
+            gfrmMFMStorageFetch.btnClose.PerformClick()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub WithoutTheLicenceImportAndEraseShowOnlyTheLicenceMessage()
         Using frm As frmMain = StartLicensed("STORED 1;2026-01-02 03:04:05;" & Spectrum())
             gflagDeviceLicence = False
