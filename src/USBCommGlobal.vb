@@ -122,9 +122,9 @@ Module USBCommGlobal
             FT_Status = FT_Read_String(FT_CurrentHandle(gintCurrentDeviceNo), strInput, FT_RxQ_Bytes, ReadUSBString)
             If Not FT_Status = FT_OK Then
                 ErrorLogWrite(strProcedureName, "FT_Read_String error " & FT_Status.ToString)
-                ' Clearing the handle here stops the timer from polling the device until it is
-                ' reopened.
-                FT_CurrentHandle(gintCurrentDeviceNo) = 0
+                ' Closing the device clears the handle, which stops the timer from polling the
+                ' device until it is reopened.
+                CloseUSBDevice()
             End If
         End If
 
@@ -163,20 +163,20 @@ Module USBCommGlobal
                         intfunc = 4
                         If FT_Status = FT_OK Then
                             intfunc = 5
-                            ' Trim drops the extra padding space from Space(n + 1), and also any
-                            ' leading or trailing spaces in the received data. The log line below
-                            ' gets the untrimmed text.
-                            _strBuffer = _strBuffer & Trim(strInput)
+                            ' Only the bytes read are taken, which drops the padding from
+                            ' Space(n + 1) and keeps any spaces in the received data. The log line
+                            ' below gets strInput as it was read.
+                            _strBuffer = _strBuffer & Left(strInput, intByteRead)
 
                             If gflagCommLogging Then CommLogWrite("Receive: " & strInput)
 
-                            ' A frame counts only when STX comes before ETX. Otherwise the buffer
-                            ' is kept, so a frame split across timer ticks is joined on a later
-                            ' tick.
+                            ' A frame is STX up to the first ETX after it. Until one is complete
+                            ' the buffer is kept, so a frame split across timer ticks is joined
+                            ' on a later tick.
                             intTXBegin = InStr(_strBuffer, ASCII_STX)
-                            intTXEnd = InStr(_strBuffer, ASCII_ETX)
+                            intTXEnd = InStr(intTXBegin + 1, _strBuffer, ASCII_ETX)
                             ' The flags are cleared whenever bytes arrive, so each flag reflects
-                            ' only the latest read. A complete frame also leaves all three false.
+                            ' only the latest read.
                             gflagAck = False
                             gflagNAck = False
                             gflagBusy = False
@@ -185,15 +185,18 @@ Module USBCommGlobal
                                 ' Example: STX at 1, ETX at 7 gives checksum from positions 4 to 6
                                 ' and payload from positions 2 to 3 (length 7 - 1 - 4 = 2). For
                                 ' payload "AB" that is 65 + 66 = 131.
+                                ' What follows ETX stays in the buffer: the start of the next frame,
+                                ' or an ACK, NAK or CAN that the tests below take at once.
                                 bytCS = CByte(Mid(_strBuffer, intTXEnd - 3, 3))
-                                _strBuffer = Mid(_strBuffer, intTXBegin + 1, intTXEnd - intTXBegin - 4)
-                                If Checksum(_strBuffer) = bytCS Then
-                                    Read2000GlobalMessage(_strBuffer)
+                                strInput = Mid(_strBuffer, intTXBegin + 1, intTXEnd - intTXBegin - 4)
+                                _strBuffer = Mid(_strBuffer, intTXEnd + 1)
+                                If Checksum(strInput) = bytCS Then
+                                    Read2000GlobalMessage(strInput)
                                 Else
-                                    MessageBox.Show("Checksum Error!  " & Checksum(_strBuffer).ToString & " >< " & bytCS.ToString)
+                                    MessageBox.Show("Checksum Error!  " & Checksum(strInput).ToString & " >< " & bytCS.ToString)
                                 End If
-                                _strBuffer = Nothing
-                            ElseIf InStr(_strBuffer, ASCII_ACK) > 0 Then
+                            End If
+                            If InStr(_strBuffer, ASCII_ACK) > 0 Then
                                 gflagAck = True
                                 _strBuffer = Nothing
                             ElseIf InStr(_strBuffer, ASCII_NAK) > 0 Then
@@ -205,17 +208,19 @@ Module USBCommGlobal
                             End If
                         Else
                             ErrorLogWrite(strProcedureName, "FT_Read_String error " & FT_Status.ToString)
-                            ' Zeroing the handle makes the check at the top skip every later poll
-                            ' until the device is reopened.
-                            FT_CurrentHandle(gintCurrentDeviceNo) = 0
+                            ' Closing the device zeroes the handle, so the check at the top skips
+                            ' every later poll until the device is reopened.
+                            CloseUSBDevice()
                         End If
                     End If
                 Else
                     ErrorLogWrite(strProcedureName, "FT_GetQueueStatus error " & FT_Status.ToString)
-                    FT_CurrentHandle(gintCurrentDeviceNo) = 0
+                    CloseUSBDevice()
                 End If
             End If
         Catch ex As Exception
+            ' A frame that can't be taken apart is dropped, so the next read does not fail on it again.
+            _strBuffer = Nothing
             ErrorLogWrite(strProcedureName, ex.Source & ": " & ex.GetType.ToString & "/" & ex.Message & " #" & intfunc.ToString)
 
             MessageBox.Show(LanguageGlobal.gstrLge_UnexpectedError & ":" & ex.GetType.ToString & "/" & ex.Message & "/" & strProcedureName, "MFM Software for TCO testing", MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -72,6 +72,11 @@ Partial Friend Class clsMFMStorageFetch
             ' Each command is sent as STX, text, the checksum as three digits, ETX. Format pads
             ' it, so 7 becomes "007".
             Call SendUSBString(Chr(2) & strFunction & Format(Checksum(strFunction), "000") & Chr(3))
+        Else
+            ' Without the device the fetch ends at once, saying why.
+            mblnInProgress = False
+            mstrStatusText = "USB device error!"
+            Exit Sub
         End If
 
         ' -1 means the stored count is not known yet, so the timer issues no requests until a
@@ -185,13 +190,14 @@ Partial Friend Class clsMFMStorageFetch
 
                             lngRes = 5
 
-                            ' Trim drops the padding spaces from Space. Data builds up across
-                            ' ticks until a complete reply is present.
-                            mstrUSBAnswer = mstrUSBAnswer & Trim(RxBuffer)
+                            ' Only the bytes read are taken, which drops the padding from Space
+                            ' and keeps the spaces in the data. Data builds up across ticks until
+                            ' a complete reply is present.
+                            mstrUSBAnswer = mstrUSBAnswer & Left(RxBuffer, BytesReceived)
 
                             If gflagCommLogging Then CommLogWrite("Receive: " & mstrUSBAnswer)
                             lngPosStart = InStr(mstrUSBAnswer, Chr(2))
-                            lngPosEnd = InStr(mstrUSBAnswer, Chr(3))
+                            lngPosEnd = InStr(lngPosStart + 1, mstrUSBAnswer, Chr(3))
                             gflagAck = False
                             gflagNAck = False
                             gflagBusy = False
@@ -211,7 +217,7 @@ Partial Friend Class clsMFMStorageFetch
                                     ErrorLogWrite(strFncName, "Checksum Error " & Checksum(mstrUSBAnswer).ToString & " >< " & bytChecksum.ToString)
                                 End If
                                 ' The whole buffer is cleared after a frame, whether or not the
-                                ' checksum matched, and any bytes after the first ETX are dropped
+                                ' checksum matched, and any bytes after its ETX are dropped
                                 ' with it.
                                 mstrUSBAnswer = Nothing
                                 mblnFirstAnswer = False
@@ -233,9 +239,9 @@ Partial Friend Class clsMFMStorageFetch
                             End If
                         Else
                             ErrorLogWrite(strFncName, "FT_Read_String error " & FT_Status.ToString)
-                            ' With the handle cleared, later ticks skip polling until the next
-                            ' send reopens the device.
-                            FT_Handle = 0
+                            ' The device is closed, which clears the handle, so later ticks skip
+                            ' polling and a new fetch can open it again.
+                            CloseUSBDevice()
                             Exit Sub
                         End If
                     Else
@@ -249,14 +255,16 @@ Partial Friend Class clsMFMStorageFetch
                     End If
                 Else
                     ErrorLogWrite(strFncName, "FT_GetQueueStatus error " & FT_Status.ToString)
-                    FT_Handle = 0
+                    CloseUSBDevice()
                     Exit Sub
                 End If
 
             End If
 
         Catch excError As Exception
-            ' lngRes records how far the poll got (0 to 5), so the log shows which step threw.
+            ' lngRes records how far the poll got (0 to 5), so the log shows which step threw. A
+            ' reply that can't be taken apart is dropped, so the next tick does not fail on it again.
+            mstrUSBAnswer = Nothing
             ErrorLogWrite(strFncName, excError.Source & ": " & excError.GetType.ToString & "/" & excError.Message & " #" & lngRes.ToString)
             MessageBox.Show(LanguageGlobal.gstrLge_UnexpectedError & ":" & excError.GetType.ToString & "/" & excError.Message & "/" & strFncName, "MFM Software for TCO testing", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

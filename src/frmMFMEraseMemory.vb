@@ -21,8 +21,8 @@ Friend Class frmMFMEraseMemory
     Private dteCommTimeOut_p1 As Date 'Remeber time when command was sent
     Private flagWaitAnswer As Boolean 'True if waiting for MFM device answer 
     ''' <summary>
-    ''' Stays set until an ACK arrives. NAK, CAN or a timeout leave it set, so the tick sends the
-    ''' command again.
+    ''' Stays set until an ACK arrives or the device can't be opened. NAK, CAN, a timeout or a
+    ''' failed read leave it set, so the tick sends the command again.
     ''' </summary>
     Private flagEraseCmd As Boolean 'True if send the erase command
     Private intCommSteps As Integer 'Index of actual communication step
@@ -102,12 +102,15 @@ Friend Class frmMFMEraseMemory
                 ' The frame is STX, the command, the checksum of the command text only as three
                 ' digits, then ETX. A checksum of 7 is sent as 007.
                 Call MFM_CommandSend(STX & strCommand & Format(Checksum(strCommand), "000") & ETX)
+            Else
+                ' Without the device the erase is given up: the next tick closes the form.
+                flagEraseCmd = False
             End If
-            ' This marks the command as attempted. The form still closes only after an ACK has
-            ' cleared flagEraseCmd.
+            ' This marks the command as attempted. The form still closes only after an ACK, or a
+            ' device that could not be opened, has cleared flagEraseCmd.
             flagCommandConfirmed = True
         ElseIf flagCommandConfirmed And Not flagWaitAnswer Then
-            'Erase complete close the form
+            'Erase complete or given up, close the form
             Me.Close()
             gfrmMFMEraseMemory = Nothing
             Exit Sub
@@ -189,8 +192,10 @@ Friend Class frmMFMEraseMemory
 
                         Else
                             ErrorLogWrite(c_ErrorLocation, "FT_Read_String error " & FT_Status.ToString)
-                            ' A zero handle makes later ticks skip polling.
-                            FT_Handle = 0 'Error in the Read string
+                            ' The device is closed and the wait ends, so the next tick sends the
+                            ' command again on a reopened device.
+                            CloseUSBDevice() 'Error in the Read string
+                            flagWaitAnswer = False
                         End If
                     Else
                         ' The timeout is only checked when nothing is queued. After 2 s the
@@ -204,7 +209,8 @@ Friend Class frmMFMEraseMemory
 
                 Else 'Error in the FT_GetQueueStatus call
                     ErrorLogWrite(c_ErrorLocation, "FT_GetQueueStatus error " & FT_Status.ToString)
-                    FT_Handle = 0 'Error in the FT_GetQueuestatus call
+                    CloseUSBDevice() 'Error in the FT_GetQueuestatus call
+                    flagWaitAnswer = False
                 End If
             End If
 

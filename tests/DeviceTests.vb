@@ -45,6 +45,28 @@ Public Class DeviceTests
     End Sub
 
     <Fact>
+    Public Sub AFrameAfterAReplyWhoseStartWasLostAndAnAckReadWithItAreTaken()
+        Dim strLost As String = Space(20)
+        Dim intRead As Integer
+
+        StartProgram()
+        WriteDeviceFile("SERIAL M1", "READING 12.5;10.25;50.0;3.5;150.0;" & Spectrum())
+        gintCurrentViewPositionNo = 3
+        Assert.True(OpenUSBDevice("M1", 115000))
+        Send(":MEAS:SPECT?")
+        FT_GetQueueStatus(FT_CurrentHandle(0), FT_RxQ_Bytes)
+        FT_Read_String(FT_CurrentHandle(0), strLost, FT_RxQ_Bytes, intRead)
+        Send(":MEAS:SPECT?")
+        Send(":SYST:ERASE;")
+        Assert.True(WaitFor(Function()
+                                CommunicationGlobalTimer()
+                                Return gflagAck
+                            End Function))
+        CloseUSBDevice()
+        Assert.Equal(12.5F, gclsCurrentMeasurement.RMSValue(3, 1))
+    End Sub
+
+    <Fact>
     Public Sub AckAndNakSetTheirFlags()
         StartProgram()
         WriteDeviceFile("SERIAL M1")

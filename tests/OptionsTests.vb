@@ -47,14 +47,16 @@ Public Class OptionsTests
             DeviceTests.Send(":MEAS:SPECT?")
             Assert.True(WaitFor(Function()
                                     CommunicationGlobalTimer()
-                                    Return LogText("Comm.log").Contains("Receive: ")
+                                    Return LogText("Comm.log").Contains("Receive: 1.5;")
                                 End Function))
             CloseUSBDevice()
             frm.mnuCommLogging.PerformClick()
             Assert.False(gflagCommLogging)
         End Using
         Assert.Contains(", Send: " & STX & ":MEAS:SPECT?", LogText("Comm.log").Substring(intLogLength))
-        Assert.Contains(", Receive: " & STX & ":MEAS:SPECT 1.5;1.0;50.0;", LogText("Comm.log").Substring(intLogLength))
+        ' The meter sends the reply's name first and its data when it has them.
+        Assert.Contains(", Receive: " & STX & ":MEAS:SPECT ", LogText("Comm.log").Substring(intLogLength))
+        Assert.Contains(", Receive: 1.5;1.0;50.0;", LogText("Comm.log").Substring(intLogLength))
     End Sub
 
     <Fact>

@@ -61,6 +61,32 @@ Public Class StorageFetchTests
     End Sub
 
     <Fact>
+    Public Sub AnImportWithoutTheMeterEndsAtOnceSayingSo()
+        Using frm As frmMain = StartLicensed()
+            gstrUSBDeviceName(0) = "M9"
+            frm.mnuFileImportFromInstrument.PerformClick()
+            Assert.False(gclsMFMStorageFetch.InProgress)
+            Assert.True(WaitFor(Function() gfrmMFMStorageFetch.lblStatus.Text = "USB device error!"))
+            gfrmMFMStorageFetch.btnClose.PerformClick()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnImportCutByUnpluggingTheMeterCanBeStartedAgainOnceItIsBack()
+        Using frm As frmMain = StartLicensed("STORED 1;2026-01-02 03:04:05;" & Spectrum())
+            frm.mnuFileImportFromInstrument.PerformClick()
+            WriteDeviceFile("STORED 1;2026-01-02 03:04:05;" & Spectrum())
+            Assert.True(WaitFor(Function() FT_Handle = 0))
+            WriteDeviceFile("SERIAL M3", "STORED 1;2026-01-02 03:04:05;" & Spectrum())
+            gfrmMFMStorageFetch.btnClose.PerformClick()
+            frm.mnuFileImportFromInstrument.PerformClick()
+            Assert.True(WaitFor(Function() Not gclsMFMStorageFetch.InProgress))
+            Assert.Equal({"1;1;2026-01-02 03:04:05;" & Spectrum()}, IO.File.ReadAllLines(IO.Directory.GetFiles(mstrStoragePath).Single))
+            gfrmMFMStorageFetch.btnClose.PerformClick()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EraseClosesItsFormOnTheAckAndTheMemoryIsEmpty()
         Using frm As frmMain = StartLicensed("STORED 1;2026-01-02 03:04:05;" & Spectrum())
             AnswerMessageBoxes(DialogResult.Yes)
@@ -68,6 +94,18 @@ Public Class StorageFetchTests
             Assert.NotNull(gfrmMFMEraseMemory)
             Assert.True(WaitFor(Function() gfrmMFMEraseMemory Is Nothing))
             Assert.Empty(StoredLines)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EraseGivesUpWhenTheMeterIsUnpluggedWhileItWaits()
+        Using frm As frmMain = StartLicensed("STORED 1;2026-01-02 03:04:05;" & Spectrum())
+            AnswerMessageBoxes(DialogResult.Yes)
+            frm.mnuFileConfigEraseUSBDevice.PerformClick()
+            Assert.True(WaitFor(Function() StoredLines().Length = 0))
+            WriteDeviceFile()
+            Assert.True(WaitFor(Function() gfrmMFMEraseMemory Is Nothing))
+            Assert.Equal(2, MessageBoxCount)
         End Using
     End Sub
 

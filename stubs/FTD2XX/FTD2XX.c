@@ -8,7 +8,11 @@
  *   STORED <band>;<date>;<295 codes>                    a spectrum in memory
  *   READING <rms>;<high>;<Hz>;<second>;<Hz>;<codes>     next :MEAS:SPECT? answer
  * Commands and data replies are framed as STX payload ddd ETX, where ddd is
- * the sum of the payload bytes mod 256 in three decimal digits.
+ * the sum of the payload bytes mod 256 in three decimal digits. A data reply
+ * arrives in two parts: up to and with the space after its name at once, the
+ * rest by the next FT_GetQueueStatus, as the meter sends its data when it has
+ * them. Taking the open device's SERIAL line out of the file unplugs it:
+ * reading fails until it is closed, and an open device can't be opened again.
  *
  * Build: gcc -shared -fPIC -o libFTD2XX.so FTD2XX.c
  */
@@ -20,6 +24,7 @@
 #define FT_OK 0
 #define FT_INVALID_HANDLE 1
 #define FT_DEVICE_NOT_FOUND 2
+#define FT_DEVICE_NOT_OPENED 3
 #define FT_IO_ERROR 4
 #define FT_LIST_NUMBER_ONLY 0x80000000u
 #define FT_LIST_BY_INDEX 0x40000000u
@@ -32,10 +37,11 @@
 #define BUFSZ 65536
 
 static int cur, last;               /* open handle (0: none), last handle given */
+static char opened[64];             /* serial of the open device */
 static char cmd[BUFSZ];             /* command being received */
 static int cmdlen, incmd;
 static char q[BUFSZ];               /* reply bytes waiting to be read */
-static int qlen;
+static int qlen, qready;            /* bytes queued, and how many of them have arrived */
 static int nreading;                /* READING lines handed out so far */
 
 /* Whole device file as a string, or NULL. The caller frees it. */
@@ -95,12 +101,20 @@ static void put1(char c)
     put(&c, 1);
 }
 
+/* Queues ACK or NAK, which arrives at once. */
+static void answer(char c)
+{
+    put1(c);
+    qready = qlen;
+}
+
 /* Queues STX head rest checksum ETX. */
 static void reply(const char *head, const char *rest, int restlen)
 {
     unsigned sum = 0;
     char d[8];
-    int i, hl = strlen(head);
+    const char *sp = strchr(head, ' ');
+    int i, hl = strlen(head), start = qlen;
 
     for (i = 0; i < hl; i++)
         sum += (unsigned char)head[i];
@@ -112,6 +126,7 @@ static void reply(const char *head, const char *rest, int restlen)
     sprintf(d, "%03u", sum % 256);
     put(d, 3);
     put1(ETX);
+    qready = sp ? start + 2 + (int)(sp - head) : qlen;
 }
 
 static void erase(const char *t)
@@ -165,18 +180,18 @@ static void command(char *s, int len)
     } else if (!strcmp(s, ":SYST:ERASE;")) {
         if (t)
             erase(t);
-        put1(ACK);
+        answer(ACK);
     } else if (!strcmp(s, ":MEAS:SPECT?") && t && (cnt = find(t, "READING ", 0, &v, &vl)) > 0) {
         nreading = nreading < cnt ? nreading + 1 : cnt;
         find(t, "READING ", nreading, &v, &vl);
         reply(":MEAS:SPECT ", v, vl);
     } else {
-        put1(NAK);
+        answer(NAK);
     }
     free(t);
     return;
 nak:
-    put1(NAK);
+    answer(NAK);
 }
 
 int FT_ListDevices(void *arg1, char *buf, unsigned flags)
@@ -205,24 +220,33 @@ int FT_ListDevices(void *arg1, char *buf, unsigned flags)
     return r;
 }
 
-int FT_OpenEx(const char *serial, int flags, int *handle)
+/* Whether the file has a SERIAL line for the serial. */
+static int listed(const char *serial)
 {
     char *t = load();
     const char *v;
-    int i, vl, r = FT_DEVICE_NOT_FOUND;
+    int i, vl, r = 0;
 
     for (i = 1; t && serial && i <= find(t, "SERIAL ", 0, &v, &vl); i++) {
         find(t, "SERIAL ", i, &v, &vl);
-        if ((int)strlen(serial) == vl && !strncmp(serial, v, vl)) {
-            cur = last = last % 1000000 + 1;
-            cmdlen = incmd = qlen = 0;
-            *handle = cur;
-            r = FT_OK;
-            break;
-        }
+        if ((int)strlen(serial) == vl && !strncmp(serial, v, vl))
+            r = 1;
     }
     free(t);
     return r;
+}
+
+int FT_OpenEx(const char *serial, int flags, int *handle)
+{
+    if (!listed(serial))
+        return FT_DEVICE_NOT_FOUND;
+    if (cur && !strcmp(serial, opened))
+        return FT_DEVICE_NOT_OPENED;
+    cur = last = last % 1000000 + 1;
+    cmdlen = incmd = qlen = qready = 0;
+    snprintf(opened, sizeof opened, "%s", serial);
+    *handle = cur;
+    return FT_OK;
 }
 
 #define CHECK(h) if ((h) == 0 || (h) != cur) return FT_INVALID_HANDLE
@@ -255,7 +279,7 @@ int FT_Purge(int h, int mask)
 {
     CHECK(h);
     if (mask & FT_PURGE_RX)
-        qlen = 0;
+        qlen = qready = 0;
     if (mask & FT_PURGE_TX)
         cmdlen = incmd = 0;
     return FT_OK;
@@ -284,20 +308,27 @@ int FT_Write(int h, const char *buf, int len, int *written)
 int FT_Read(int h, char *buf, int n, int *got)
 {
     CHECK(h);
-    if (n > qlen)
-        n = qlen;
+    if (!listed(opened))
+        return FT_IO_ERROR;
+    if (n > qready)
+        n = qready;
     if (n < 0)
         n = 0;
     memcpy(buf, q, n);
     memmove(q, q + n, qlen - n);
     qlen -= n;
+    qready -= n;
     *got = n;
     return FT_OK;
 }
 
+/* Reports the bytes that have arrived; the rest of the queue arrives by the next call. */
 int FT_GetQueueStatus(int h, int *rx)
 {
     CHECK(h);
-    *rx = qlen;
+    if (!listed(opened))
+        return FT_IO_ERROR;
+    *rx = qready;
+    qready = qlen;
     return FT_OK;
 }
