@@ -698,8 +698,8 @@ Friend Class frmMain
             Me.OpenFileDialog.RestoreDirectory = True
             Me.OpenFileDialog.Multiselect = False
 
-            ' Attach to Database Name
-            Me.OpenFileDialog.ShowDialog()
+            ' Attach to Database Name, unless the user cancels
+            If Me.OpenFileDialog.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
 
             ' Verify that DB name is not empty
             If VB.Len(Me.OpenFileDialog.FileName) > 0 Then
@@ -767,6 +767,8 @@ Friend Class frmMain
                     ' Create database
                     cat.Create("Provider=" & "Microsoft.Jet.OLEDB.4.0" & ";Data Source=" & _
                         Me.SaveFileDialog.FileName)
+                    ' Create leaves its connection open on the new file.
+                    cat.ActiveConnection.Close()
                     ' Set only after Create succeeds, so a failed create leaves the previous
                     ' database name in the configuration and the registry.
                     gstructConfig.DatabaseName = Me.SaveFileDialog.FileName

@@ -61,6 +61,9 @@ Public Class MeasurementTests
             gfrmNewMeasTCOTest.btnSave.PerformClick()
             gfrmNewMeasTCOTest.btnSave.PerformClick()
             frm.mnuFileOpen.PerformClick()
+            Dim frmFirstSearch As frmMeasTCOTestSearch = gfrmMeasTCOTestSearch
+            frm.mnuFileOpen.PerformClick()
+            Assert.True(frmFirstSearch.IsDisposed)
             Assert.Equal({"Saved"}, gfrmMeasTCOTestSearch.lvwMeasurements.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
             Assert.Equal("Std 1", gfrmMeasTCOTestSearch.lvwMeasurements.Items(0).SubItems(1).Text)
             gfrmMeasTCOTestSearch.lvwMeasurements.Items(0).Selected = True

@@ -47,7 +47,7 @@ Module TestHelpers
     Friend Sub CreateDatabase()
         gstructConfig.DatabaseName = IO.Path.Combine(TestFolder, "test.mdb")
         KillFile(gstructConfig.DatabaseName)
-        Call New ADOX.Catalog().Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & gstructConfig.DatabaseName)
+        Call New ADOX.Catalog().Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & gstructConfig.DatabaseName).Close()
         Assert.True(AccessDatabaseInit())
     End Sub
 

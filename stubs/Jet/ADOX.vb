@@ -4,8 +4,11 @@ Namespace ADOX
 
     Public Class Catalog
 
+        ' The connection that Create leaves open on the new file, for the caller to close.
+        Public Property ActiveConnection As ADODB.Connection
+
         ' Creates a new, empty database file; fails if the file already exists, as Jet does.
-        ' Returns Nothing: no connection is left open on the new file.
+        ' Returns the connection it leaves open.
         Public Function Create(ByVal ConnectString As String) As Object
             Dim fileName As String = ADODB.JetFile.DataSource(ConnectString)
             If File.Exists(fileName) Then Throw New IOException("Database already exists.")
@@ -13,7 +16,9 @@ Namespace ADOX
                 ' Writes the database header, so the file is a valid SQLite database.
                 ADODB.JetFile.RunNonQuery(cn, "PRAGMA user_version = 0")
             End Using
-            Return Nothing
+            ActiveConnection = New ADODB.Connection
+            ActiveConnection.Open(ConnectString)
+            Return ActiveConnection
         End Function
 
     End Class
