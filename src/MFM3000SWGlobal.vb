@@ -286,9 +286,9 @@ Module MFM3000SWGlobal
         dgridPositions.Rows(gintCurrentViewPositionNo - 2).Selected = True
         gintCurrentViewPositionNo = gintCurrentViewPositionNo - 1
         ' The position number is 1-based and FirstDisplayedScrollingRowIndex is 0-based. The view
-        ' scrolls up one row when the moved position goes above the top visible row, but not when
-        ' it reaches position 1.
-        If gintCurrentViewPositionNo < dgridPositions.FirstDisplayedScrollingRowIndex And gintCurrentViewPositionNo > 1 Then
+        ' scrolls up one row when the moved position's row goes above the top visible row, but
+        ' not when it reaches position 1.
+        If gintCurrentViewPositionNo - 1 < dgridPositions.FirstDisplayedScrollingRowIndex And gintCurrentViewPositionNo > 1 Then
           dgridPositions.FirstDisplayedScrollingRowIndex -= 1
         End If
       End If
@@ -503,6 +503,10 @@ Module MFM3000SWGlobal
     PrinterString(grphPage, strHeader, fontTitle, brushText, 100.0F, 100.0F, 600.0F, StringAlignment.Center, 1)
     PrinterString(grphPage, strDescription, fontLine, brushText, 100.0F, 140.0F, 600.0F, StringAlignment.Center, 1)
     PrinterString(grphPage, "Page " & intPageNo.ToString, fontPage, brushText, 100.0F, 150.0F, 600.0F, StringAlignment.Far, 1)
+    fontTitle.Dispose()
+    fontLine.Dispose()
+    fontPage.Dispose()
+    brushText.Dispose()
   End Sub
 
   Friend Sub PrinterString(ByRef grphPage As Graphics, ByVal strText As String, ByVal fontText As Font, ByVal brushText As SolidBrush, _
@@ -523,6 +527,7 @@ Module MFM3000SWGlobal
     strPrint = strText
 
     grphPage.DrawString(strPrint, fontText, brushText, rectText, formText)
+    formText.Dispose()
   End Sub
 
 

@@ -193,8 +193,9 @@ Partial Class frmSpectrumGraph
                 Me.TChart1.Axes.Left.Labels.Items.Add(10000, "10uT")
             End If
 
-            ' This runs on every call, including Reset, and each time it builds a new series on
-            ' TChart1.Chart and assigns it to Histogram1.
+            ' This runs on every call, including Reset, and each time it takes the old series off
+            ' the chart, builds a new one on TChart1.Chart and assigns it to Histogram1.
+            Me.TChart1.Series.Remove(Me.Histogram1)
             Me.Histogram1 = New Histogram(Me.TChart1.Chart)
 
             Me.Histogram1.Color = Color.Blue
@@ -320,6 +321,7 @@ Partial Class frmSpectrumGraph
             ' Draw the text (title) for this page
             titleText = titleText
             g.DrawString(titleText, defaultFont, myBrush, rectangle, format)
+            format.Dispose()
 
 
             ' Print picture 
@@ -334,8 +336,12 @@ Partial Class frmSpectrumGraph
             End With
         Finally
             ' The image is disposed here so the file is no longer held open when KillFile deletes
-            ' it after Print().
+            ' it after Print(). The fonts, brush and pen are made anew for each page.
             myPicture.Dispose()
+            defaultFont.Dispose()
+            headerFont.Dispose()
+            myBrush.Dispose()
+            framePen.Dispose()
         End Try
     End Sub
 #End Region
