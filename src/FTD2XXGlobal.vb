@@ -19,7 +19,6 @@ Module FTD2XXGlobal
     Friend Declare Function FT_GetQueueStatus Lib "FTD2XX.DLL" (ByVal intHandle As Integer, ByRef intRxBytes As Integer) As Integer
 
     Friend Const FT_OK As Integer = 0
-    Friend Const FTDI_OK As Integer = FT_OK
     Friend Const FT_DEVICE_NOT_FOUND As Integer = 2
     Friend Const FT_OPEN_BY_SERIAL_NUMBER As Integer = 1
     Friend Const FT_LIST_NUMBER_ONLY As Integer = &H80000000
@@ -27,14 +26,11 @@ Module FTD2XXGlobal
     Friend Const FT_PURGE_RX As Integer = 1
     Friend Const FT_PURGE_TX As Integer = 2
     Friend Const FT_DATA_BITS_8 As Byte = 8
-    Friend Const FT_BITS_8 As Byte = FT_DATA_BITS_8
     Friend Const FT_STOP_BITS_1 As Byte = 0
     Friend Const FT_PARITY_NONE As Byte = 0
     Friend Const FT_FLOW_RTS_CTS As Short = &H100
     Friend Const FT_XON As Byte = &H11
-    Friend Const FT_XON_VALUE As Byte = FT_XON
     Friend Const FT_XOFF As Byte = &H13
-    Friend Const FT_XOFF_VALUE As Byte = FT_XOFF
 
     Friend FT_Handle As Integer
     Friend FT_Status As Integer
@@ -45,10 +41,5 @@ Module FTD2XXGlobal
     Friend Const ACK As String = Chr(6)
     Friend Const NAK As String = Chr(21)
     Friend Const CAN As String = Chr(24)
-    Friend Const ASCII_STX As String = STX
-    Friend Const ASCII_ETX As String = ETX
-    Friend Const ASCII_ACK As String = ACK
-    Friend Const ASCII_NAK As String = NAK
-    Friend Const ASCII_CAN As String = CAN
 
 End Module

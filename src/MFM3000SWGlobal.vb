@@ -74,7 +74,7 @@ Module MFM3000SWGlobal
       ' baud rate, 8 data bits with 1 stop bit and no parity, RTS/CTS flow control, and finally
       ' RTS and DTR. Any failed step exits with False and leaves the handle as it is at that
       ' point.
-      FT_Status = FT_OpenBySerialNumber(strDeviceName, 1, FT_Handle)
+      FT_Status = FT_OpenBySerialNumber(strDeviceName, FT_OPEN_BY_SERIAL_NUMBER, FT_Handle)
       If FT_Status <> FT_OK Then
         ' Only the first USB error shows a message box. This module never resets the flag, so
         ' later failures return False without any message.
@@ -123,7 +123,7 @@ Module MFM3000SWGlobal
         Exit Function
       End If
 
-      FT_Status = FT_SetFlowControl(FT_Handle, FT_FLOW_RTS_CTS, CType(&H11, System.Byte), CType(&H13, System.Byte))
+      FT_Status = FT_SetFlowControl(FT_Handle, FT_FLOW_RTS_CTS, FT_XON, FT_XOFF)
       If FT_Status <> FT_OK Then
         If Not mblnErrorWritten Then
           mblnErrorWritten = True

@@ -24,7 +24,7 @@ Module USBCommGlobal
             ' A nonzero handle is taken as an open device and is closed before reopening.
             If FT_CurrentHandle(gintCurrentDeviceNo) Then CloseUSBDevice()
 
-            FT_Status = FT_OpenBySerialNumber(strDeviceName, 1, FT_CurrentHandle(gintCurrentDeviceNo))
+            FT_Status = FT_OpenBySerialNumber(strDeviceName, FT_OPEN_BY_SERIAL_NUMBER, FT_CurrentHandle(gintCurrentDeviceNo))
             If FT_Status <> FT_OK Then
                 MessageBox.Show("USB device error!", "MFM Software for TCO testing", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Exit Function
@@ -50,13 +50,13 @@ Module USBCommGlobal
                 Exit Function
             End If
 
-            FT_Status = FT_SetDataCharacteristics(FT_CurrentHandle(gintCurrentDeviceNo), FT_Bits_8, FT_Stop_Bits_1, FT_Parity_None)
+            FT_Status = FT_SetDataCharacteristics(FT_CurrentHandle(gintCurrentDeviceNo), FT_DATA_BITS_8, FT_STOP_BITS_1, FT_PARITY_NONE)
             If FT_Status <> FT_OK Then
                 MessageBox.Show("USB device parameter error!", "MFM Software for TCO testing", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Exit Function
             End If
 
-            FT_Status = FT_SetFlowControl(FT_CurrentHandle(gintCurrentDeviceNo), 256, FT_XON_VALUE, FT_XOFF_VALUE)
+            FT_Status = FT_SetFlowControl(FT_CurrentHandle(gintCurrentDeviceNo), FT_FLOW_RTS_CTS, FT_XON, FT_XOFF)
             If FT_Status <> FT_OK Then
                 MessageBox.Show("USB device flow error!", "MFM Software for TCO testing", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Exit Function
@@ -173,8 +173,8 @@ Module USBCommGlobal
                             ' A frame is STX up to the first ETX after it. Until one is complete
                             ' the buffer is kept, so a frame split across timer ticks is joined
                             ' on a later tick.
-                            intTXBegin = InStr(_strBuffer, ASCII_STX)
-                            intTXEnd = InStr(intTXBegin + 1, _strBuffer, ASCII_ETX)
+                            intTXBegin = InStr(_strBuffer, STX)
+                            intTXEnd = InStr(intTXBegin + 1, _strBuffer, ETX)
                             ' The flags are cleared whenever bytes arrive, so each flag reflects
                             ' only the latest read.
                             gflagAck = False
@@ -196,13 +196,13 @@ Module USBCommGlobal
                                     MessageBox.Show("Checksum Error!  " & Checksum(strInput).ToString & " >< " & bytCS.ToString)
                                 End If
                             End If
-                            If InStr(_strBuffer, ASCII_ACK) > 0 Then
+                            If InStr(_strBuffer, ACK) > 0 Then
                                 gflagAck = True
                                 _strBuffer = Nothing
-                            ElseIf InStr(_strBuffer, ASCII_NAK) > 0 Then
+                            ElseIf InStr(_strBuffer, NAK) > 0 Then
                                 gflagNAck = True
                                 _strBuffer = Nothing
-                            ElseIf InStr(_strBuffer, ASCII_CAN) > 0 Then
+                            ElseIf InStr(_strBuffer, CAN) > 0 Then
                                 gflagBusy = True
                                 _strBuffer = Nothing
                             End If

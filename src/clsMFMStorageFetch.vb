@@ -71,7 +71,7 @@ Partial Friend Class clsMFMStorageFetch
         If OpenUSBDevice(gstrUSBDeviceName(gintCurrentDeviceNo), 115000) Then
             ' Each command is sent as STX, text, the checksum as three digits, ETX. Format pads
             ' it, so 7 becomes "007".
-            Call SendUSBString(Chr(2) & strFunction & Format(Checksum(strFunction), "000") & Chr(3))
+            Call SendUSBString(STX & strFunction & Format(Checksum(strFunction), "000") & ETX)
         Else
             ' Without the device the fetch ends at once, saying why.
             mblnInProgress = False
@@ -104,7 +104,7 @@ Partial Friend Class clsMFMStorageFetch
             If mintCurrentSpectrumNo > 0 And mintCurrentSpectrumNo <= mintStoredSpectrumCount And Not mblnFirstAnswer Then
                 strFunction = ":FETC:SPECT:STOR?" & mintCurrentSpectrumNo.ToString & ";"
                 If OpenUSBDevice(gstrUSBDeviceName(gintCurrentDeviceNo), 115000) Then
-                    Call SendUSBString(Chr(2) & strFunction & Format(Checksum(strFunction), "000") & Chr(3))
+                    Call SendUSBString(STX & strFunction & Format(Checksum(strFunction), "000") & ETX)
                 End If
             ElseIf mintCurrentSpectrumNo > mintStoredSpectrumCount And Not mblnLoggingDone And Not mblnLoggingStoreDelete Then
                 ' The file is written before LoggingDone is set, so the erase is always sent after
@@ -116,7 +116,7 @@ Partial Friend Class clsMFMStorageFetch
             ElseIf mblnLoggingDone And Not mblnFirstAnswer Then
                 strFunction = ":SYST:ERASE;"
                 If OpenUSBDevice(gstrUSBDeviceName(gintCurrentDeviceNo), 115000) Then
-                    Call SendUSBString(Chr(2) & strFunction & Format(Checksum(strFunction), "000") & Chr(3))
+                    Call SendUSBString(STX & strFunction & Format(Checksum(strFunction), "000") & ETX)
                 End If
                 mblnLoggingStoreDelete = True
             ElseIf mblnLoggingStoreDelete And Not mblnFirstAnswer Then
@@ -196,8 +196,8 @@ Partial Friend Class clsMFMStorageFetch
                             mstrUSBAnswer = mstrUSBAnswer & Left(RxBuffer, BytesReceived)
 
                             If gflagCommLogging Then CommLogWrite("Receive: " & mstrUSBAnswer)
-                            lngPosStart = InStr(mstrUSBAnswer, Chr(2))
-                            lngPosEnd = InStr(lngPosStart + 1, mstrUSBAnswer, Chr(3))
+                            lngPosStart = InStr(mstrUSBAnswer, STX)
+                            lngPosEnd = InStr(lngPosStart + 1, mstrUSBAnswer, ETX)
                             gflagAck = False
                             gflagNAck = False
                             gflagBusy = False
@@ -221,18 +221,18 @@ Partial Friend Class clsMFMStorageFetch
                                 ' with it.
                                 mstrUSBAnswer = Nothing
                                 mblnFirstAnswer = False
-                            ElseIf InStr(mstrUSBAnswer, Chr(6)) > 0 Then
+                            ElseIf InStr(mstrUSBAnswer, ACK) > 0 Then
                                 gflagAck = True
                                 mstrUSBAnswer = Nothing
                                 mblnFirstAnswer = False
                                 ' Only an ACK clears LoggingDone. Until one arrives, each timeout
                                 ' or NAK lets the timer send the erase again.
                                 mblnLoggingDone = False
-                            ElseIf InStr(mstrUSBAnswer, Chr(21)) > 0 Then
+                            ElseIf InStr(mstrUSBAnswer, NAK) > 0 Then
                                 gflagNAck = True
                                 mstrUSBAnswer = Nothing
                                 mblnFirstAnswer = False
-                            ElseIf InStr(mstrUSBAnswer, Chr(24)) > 0 Then
+                            ElseIf InStr(mstrUSBAnswer, CAN) > 0 Then
                                 gflagBusy = True
                                 mstrUSBAnswer = Nothing
                                 mblnFirstAnswer = False
@@ -290,8 +290,7 @@ Partial Friend Class clsMFMStorageFetch
             If FT_Handle <> 0 Then
                 CloseUSBDevice()
             End If
-            ' The flag 1 selects opening by serial number.
-            FT_Status = FT_OpenBySerialNumber(strSerial, 1, FT_Handle)
+            FT_Status = FT_OpenBySerialNumber(strSerial, FT_OPEN_BY_SERIAL_NUMBER, FT_Handle)
             If FT_Status <> FT_OK Then
                 MessageBox.Show("USB device error!", "MFM Software for TCO testing", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Exit Function

@@ -75,7 +75,7 @@ Friend Class frmMFMEraseMemory
             CommLogWrite("Send: " & strCommand)
         End If
 
-        If FT_Status <> FTDI_OK Then 'USB communication error
+        If FT_Status <> FT_OK Then 'USB communication error
             MessageBox.Show("FT_Write_String error!", "MFM Software for TCO testing", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End If
 
@@ -148,7 +148,7 @@ Friend Class frmMFMEraseMemory
                 intCommunicationError = 1
                 FT_Status = FT_GetQueueStatus(FT_Handle, FT_RxQ_Bytes)
                 intCommunicationError = 2
-                If FT_Status = FTDI_OK Then
+                If FT_Status = FT_OK Then
                     intCommunicationError = 3
                     If FT_RxQ_Bytes > 0 Then
                         ' The buffer is one character longer than the read. Trim below drops the
@@ -156,7 +156,7 @@ Friend Class frmMFMEraseMemory
                         Dim sTemp As String = Space(FT_RxQ_Bytes + 1)
                         FT_Status = FT_Read_String(FT_Handle, sTemp, FT_RxQ_Bytes, lngBytesRead)
                         intCommunicationError = 4
-                        If FT_Status = FTDI_OK Then
+                        If FT_Status = FT_OK Then
                             intCommunicationError = 5
 
                             strMFM_AnswerString = strMFM_AnswerString & Trim(sTemp)
@@ -241,14 +241,14 @@ Friend Class frmMFMEraseMemory
             ' Any previous handle is closed first so only one is held. A failing step below
             ' returns False with the new handle still open, and the next call closes it.
             If FT_Handle <> 0 Then CloseUSBDevice()
-            FT_Status = FT_OpenBySerialNumber(strSerialNumber, 1, FT_Handle)
-            If FT_Status <> 0 Then
+            FT_Status = FT_OpenBySerialNumber(strSerialNumber, FT_OPEN_BY_SERIAL_NUMBER, FT_Handle)
+            If FT_Status <> FT_OK Then
                 MessageBox.Show("USB device error!", "MFM Software for TCO testing", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Function
             End If
 
             FT_Status = FT_ResetDevice(FT_Handle)
-            If FT_Status <> 0 Then
+            If FT_Status <> FT_OK Then
                 MessageBox.Show("USB device reset error!", "MFM Software for TCO testing", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Function
             End If
@@ -256,39 +256,39 @@ Friend Class frmMFMEraseMemory
             ' Purged after the reset so bytes left from an earlier exchange cannot be read as the
             ' answer to this command.
             FT_Status = FT_Purge(FT_Handle, FT_PURGE_RX Or FT_PURGE_TX)
-            If FT_Status <> 0 Then
+            If FT_Status <> FT_OK Then
                 MessageBox.Show("USB device purge error!", "MFM Software for TCO testing", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Function
             End If
 
             FT_Status = FT_SetBaudRate(FT_Handle, intBaudrate)
-            If FT_Status <> 0 Then
+            If FT_Status <> FT_OK Then
                 MessageBox.Show("USB device baudrate error!", "MFM Software for TCO testing", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Function
             End If
 
-            FT_Status = FT_SetDataCharacteristics(FT_Handle, FT_BITS_8, FT_STOP_BITS_1, FT_PARITY_NONE)
-            If FT_Status <> 0 Then
+            FT_Status = FT_SetDataCharacteristics(FT_Handle, FT_DATA_BITS_8, FT_STOP_BITS_1, FT_PARITY_NONE)
+            If FT_Status <> FT_OK Then
                 MessageBox.Show("USB device parameter error!", "MFM Software for TCO testing", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Function
             End If
 
             ' Hardware RTS/CTS handshaking. The XON/XOFF characters passed here are only used in
             ' XON/XOFF mode.
-            FT_Status = FT_SetFlowControl(FT_Handle, FT_FLOW_RTS_CTS, &H11, &H13)
-            If FT_Status <> 0 Then
+            FT_Status = FT_SetFlowControl(FT_Handle, FT_FLOW_RTS_CTS, FT_XON, FT_XOFF)
+            If FT_Status <> FT_OK Then
                 MessageBox.Show("USB device flow error!", "MFM Software for TCO testing", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Function
             End If
 
             FT_Status = FT_SetRts(FT_Handle)
-            If FT_Status <> 0 Then
+            If FT_Status <> FT_OK Then
                 MessageBox.Show("USB device RTS error!", "MFM Software for TCO testing", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Function
             End If
 
             FT_Status = FT_SetDtr(FT_Handle)
-            If FT_Status <> 0 Then
+            If FT_Status <> FT_OK Then
                 MessageBox.Show("USB device DTR error!", "MFM Software for TCO testing", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Function
             End If
@@ -312,7 +312,7 @@ Friend Class frmMFMEraseMemory
             'Close USB device
             FT_Status = FT_Close(FT_Handle)
             ' The handle is only cleared after a successful close. On failure it keeps its value.
-            If FT_Status <> 0 Then Exit Sub 'Error in the close
+            If FT_Status <> FT_OK Then Exit Sub 'Error in the close
             FT_Handle = 0
 
         Catch exc As Exception
