@@ -54,9 +54,9 @@ Partial Class frmMain
     Friend WithEvents mnuFileNew4 As System.Windows.Forms.MenuItem
     Friend WithEvents mnuFileConfigEFMDevice As System.Windows.Forms.MenuItem
     Friend WithEvents mnuFileDatabase As System.Windows.Forms.MenuItem
-    Friend WithEvents mnuFileDataseCreate As System.Windows.Forms.MenuItem
-    Friend WithEvents mnuFileDataseAttach As System.Windows.Forms.MenuItem
-    Friend WithEvents mnuFileDataseRepair As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuFileDatabaseCreate As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuFileDatabaseAttach As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuFileDatabaseRepair As System.Windows.Forms.MenuItem
     Friend WithEvents SaveFileDialog As System.Windows.Forms.SaveFileDialog
     Friend WithEvents OpenFileDialog As System.Windows.Forms.OpenFileDialog
     Friend WithEvents mnuFileNew5 As System.Windows.Forms.MenuItem
@@ -81,9 +81,9 @@ Partial Class frmMain
         Me.MainMenu1 = New System.Windows.Forms.MainMenu(Me.components)
         Me.mnuFile = New System.Windows.Forms.MenuItem
         Me.mnuFileDatabase = New System.Windows.Forms.MenuItem
-        Me.mnuFileDataseCreate = New System.Windows.Forms.MenuItem
-        Me.mnuFileDataseAttach = New System.Windows.Forms.MenuItem
-        Me.mnuFileDataseRepair = New System.Windows.Forms.MenuItem
+        Me.mnuFileDatabaseCreate = New System.Windows.Forms.MenuItem
+        Me.mnuFileDatabaseAttach = New System.Windows.Forms.MenuItem
+        Me.mnuFileDatabaseRepair = New System.Windows.Forms.MenuItem
         Me.mnuFileNew = New System.Windows.Forms.MenuItem
         Me.mnuFileNew1 = New System.Windows.Forms.MenuItem
         Me.mnuFileNew2 = New System.Windows.Forms.MenuItem
@@ -151,23 +151,23 @@ Partial Class frmMain
         'mnuFileDatabase
         '
         Me.mnuFileDatabase.Index = 0
-        Me.mnuFileDatabase.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuFileDataseCreate, Me.mnuFileDataseAttach, Me.mnuFileDataseRepair})
+        Me.mnuFileDatabase.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuFileDatabaseCreate, Me.mnuFileDatabaseAttach, Me.mnuFileDatabaseRepair})
         Me.mnuFileDatabase.Text = "Database"
         '
-        'mnuFileDataseCreate
+        'mnuFileDatabaseCreate
         '
-        Me.mnuFileDataseCreate.Index = 0
-        Me.mnuFileDataseCreate.Text = "Create"
+        Me.mnuFileDatabaseCreate.Index = 0
+        Me.mnuFileDatabaseCreate.Text = "Create"
         '
-        'mnuFileDataseAttach
+        'mnuFileDatabaseAttach
         '
-        Me.mnuFileDataseAttach.Index = 1
-        Me.mnuFileDataseAttach.Text = "Attach"
+        Me.mnuFileDatabaseAttach.Index = 1
+        Me.mnuFileDatabaseAttach.Text = "Attach"
         '
-        'mnuFileDataseRepair
+        'mnuFileDatabaseRepair
         '
-        Me.mnuFileDataseRepair.Index = 2
-        Me.mnuFileDataseRepair.Text = "Repair"
+        Me.mnuFileDatabaseRepair.Index = 2
+        Me.mnuFileDatabaseRepair.Text = "Repair"
         '
         'mnuFileNew
         '

@@ -100,7 +100,7 @@ Friend Class frmMain
     ''' registry, runs SetLanguage, and refreshes the menus last. The refresh reads both
     ''' gintCurLanguageNo and the gstrLge_ texts.
     ''' </summary>
-    Private Sub mnuFileLangNorweigian_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFileLangNorwegian.Click
+    Private Sub mnuFileLangNorwegian_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFileLangNorwegian.Click
         gintCurLanguageNo = 5
         WriteLanguageToRegistry()
         SetLanguage()
@@ -355,7 +355,7 @@ Friend Class frmMain
 
 #End Region
 
-#Region " Menu: File\Config... "
+#Region " Menu: Options\Mätkonfiguration "
 
     Private Sub mnuOptionsMeasConfig_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuOptionsMeasConfig.Click
         If Not (gfrmMeasConfig Is Nothing) Then
@@ -451,7 +451,7 @@ Friend Class frmMain
 
 #End Region
 
-#Region " Menu: File\Config\UsbDevice\1 "
+#Region " Menu: File\Config\UsbDevice "
 
     ''' <summary>
     ''' Device numbers by menu item: main device 0, Down 1, Center 2, Up 3. The EFM item also uses
@@ -477,7 +477,7 @@ Friend Class frmMain
 
 #End Region
 
-#Region " Menu: File\Config\UsbDevice\Instrument actual position "
+#Region " Menu: File\Config\UsbDevice\Center "
 
     Private Sub mnuFileConfigUsbDeviceCenter_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFileConfigUSBDeviceCenter.Click
         ' Show USB-Device
@@ -498,7 +498,7 @@ Friend Class frmMain
 
 #End Region
 
-#Region " Menu: File\Config\UsbDevice\3 "
+#Region " Menu: File\Config\UsbDevice\Down "
 
     Private Sub mnuFileConfigUsbDeviceDown_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFileConfigUSBDeviceDown.Click
         ' Show USB-Device
@@ -519,7 +519,7 @@ Friend Class frmMain
 
 #End Region
 
-#Region " Menu: File\Config\UsbDevice\4"
+#Region " Menu: File\Config\UsbDevice\Up "
 
     Private Sub mnuFileConfigUsbDeviceUp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFileConfigUSBDeviceUp.Click
         ' Show USB-Device
@@ -675,13 +675,10 @@ Friend Class frmMain
 
 #Region " Menu: File\DataBase\Attach "
 
-    Private Sub mnuFileDatabaseAttach_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFileDataseAttach.Click
-        Dim cat As Catalog
+    Private Sub mnuFileDatabaseAttach_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFileDatabaseAttach.Click
         Dim oRegKey As Microsoft.Win32.RegistryKey
-        Const PROC_NAME As String = "frmMain_mnuFileDataseAttach_Click"
+        Const PROC_NAME As String = "frmMain_mnuFileDatabaseAttach_Click"
 
-        ' Instantiate Catalog Objects
-        cat = New ADOX.Catalog
         ' Default to null
         oRegKey = Nothing
 
@@ -729,7 +726,7 @@ Friend Class frmMain
 
 #Region " Menu: File\DataBase\Create "
 
-    Private Sub mnuFileDatabaseCreate_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFileDataseCreate.Click
+    Private Sub mnuFileDatabaseCreate_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFileDatabaseCreate.Click
         Dim cat As Catalog
         Dim oRegKey As Microsoft.Win32.RegistryKey
         Const PROC_NAME As String = "frmMain_mnuFileDatabaseCreate_Click"
@@ -804,7 +801,7 @@ Friend Class frmMain
 
 #Region " Menu: File\DataBase\Repair "
 
-    Private Sub mnuFileDatabaseRepair_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFileDataseRepair.Click
+    Private Sub mnuFileDatabaseRepair_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFileDatabaseRepair.Click
         Const PROC_NAME As String = "frmMain_mnuFileDatabaseRepair_Click"
 
         ' The default button is No, so pressing Enter does not start a repair. The caption uses
@@ -842,7 +839,7 @@ Friend Class frmMain
 #End Region
 
 #Region " Menu: File\Configuration\USB_4761 "
-    Private Sub mnuFileConfigLogging_USB_4761_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFileConfigUSB_4761.Click
+    Private Sub mnuFileConfigUSB_4761_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFileConfigUSB_4761.Click
         ' If window is opened then close and open again
         If Not (gfrmUSB_4761 Is Nothing) Then
             If MessageBox.Show("Are you sure about closing existing form?", "MFM Software for TCO testing", _

@@ -42,7 +42,7 @@ Public Class DatabaseTests
         AnswerMessageBoxes(DialogResult.Yes)
         Using frm As New frmMain
             frm.Show()
-            frm.mnuFileDataseRepair.PerformClick()
+            frm.mnuFileDatabaseRepair.PerformClick()
         End Using
         Assert.Equal(1, MessageBoxCount)
         Assert.False(IO.File.Exists(gstructConfig.DatabaseName & ".new"))
