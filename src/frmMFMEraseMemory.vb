@@ -32,11 +32,11 @@ Friend Class frmMFMEraseMemory
     Private Const c_CmdSteps_Checksum As Integer = 2
     Private Const c_CmdSteps_End As Integer = 3
 
-#End Region 'Done
+#End Region
 
 #Region " Windows Form Designer generated code "
 
-#End Region 'Done
+#End Region
 
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
         DialogResult = System.Windows.Forms.DialogResult.Cancel
@@ -81,7 +81,7 @@ Friend Class frmMFMEraseMemory
 
     End Sub
 
-    Private Sub tmrCommunication_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles tmrEraseMemory.Tick
+    Private Sub tmrEraseMemory_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles tmrEraseMemory.Tick
 
         Dim strCommand As String
         Static flagCommandConfirmed As Boolean

@@ -15,7 +15,7 @@ Friend Class frmMFMStorageFetch
 
 #Region "Global declarations"
 
-    Private Const c_frmName As String = "frmMFMStoredFetch"
+    Private Const c_frmName As String = "frmMFMStorageFetch"
 
     Private dteCommTimeOut_p1 As Date
     Private flagWaitAnswer As Boolean
@@ -31,15 +31,15 @@ Friend Class frmMFMStorageFetch
     Private dteRxValueTime(3, 8500) As Date
     Dim intRxValueBins(3) As Integer
 
-#End Region 'Done
+#End Region
 
 
 #Region " Windows Form Designer generated code "
 
-#End Region 'Done
+#End Region
 
 
-    Private Sub frmMFMStoredFetch_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMFMStorageFetch_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 
         Me.Cursor = Cursors.WaitCursor
 
@@ -58,7 +58,7 @@ Friend Class frmMFMStorageFetch
 
     End Sub
 
-    Private Sub tmrStoredFetch_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles tmrStorageFetch.Tick
+    Private Sub tmrStorageFetch_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles tmrStorageFetch.Tick
 
         tmrStorageFetch.Enabled = False
 
