@@ -487,8 +487,6 @@ Module MFM3000SWGlobal
     Dim fontTitle As Font
     Dim fontLine As Font
     Dim fontPage As Font
-    Dim rsizText As SizeF
-    rsizText = New SizeF()
     Dim brushText As SolidBrush
 
     ' Font sizes are given in pixels, not points.
@@ -511,12 +509,9 @@ Module MFM3000SWGlobal
 
   Friend Sub PrinterString(ByRef grphPage As Graphics, ByVal strText As String, ByVal fontText As Font, ByVal brushText As SolidBrush, _
                            ByVal sngXpos As Single, ByVal sngYpos As Single, ByVal sngWidth As Single, ByVal alignText As StringAlignment, ByVal intRows As Integer)
-    Dim strPrint As String
-    Dim rsizText As SizeF
     Dim rectText As RectangleF  'declares a rectangle in which to write the text
     Dim formText As StringFormat
 
-    rsizText = grphPage.MeasureString(strText, fontText)
     ' The rectangle is exactly intRows lines high at this font's line height, so text needing more
     ' lines is clipped. For example, 2 rows of a 14-pixel font give a rectangle about 32 units
     ' high.
@@ -524,9 +519,8 @@ Module MFM3000SWGlobal
 
     formText = New StringFormat
     formText.Alignment = alignText
-    strPrint = strText
 
-    grphPage.DrawString(strPrint, fontText, brushText, rectText, formText)
+    grphPage.DrawString(strText, fontText, brushText, rectText, formText)
     formText.Dispose()
   End Sub
 

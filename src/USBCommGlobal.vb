@@ -281,7 +281,6 @@ Module USBCommGlobal
     End Function
 
     Friend Sub CommLogWrite(ByVal strCommString As String)
-        Dim myFileInfo As System.IO.FileInfo
         Dim myFileStream As System.IO.StreamWriter
         Dim strFullFileName As String
         Dim strProcedureName As String = "USBCommGlobal_CommLogWrite"
@@ -290,7 +289,6 @@ Module USBCommGlobal
         ' written per call.
         strFullFileName = Application.StartupPath & "\Comm.log"
 
-        myFileInfo = New System.IO.FileInfo(strFullFileName)
         Try
             myFileStream = System.IO.File.AppendText(strFullFileName)
             myFileStream.WriteLine(Format(Now, "yyyy-MM-dd HH:mm:ss") & ", " & strCommString)

@@ -217,8 +217,6 @@ Partial Class frmSpectrumGraph
 
     Private Sub TChart1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TChart1.MouseMove
 
-        Dim arrXValue(3) As Integer
-
         Const ModuleName As String = frmSpectrumGraph.ModuleName & "_TChart1_MouseMove"
 
         Try
@@ -289,10 +287,8 @@ Partial Class frmSpectrumGraph
         ' Declare and initialize variables
         Dim layoutSize As New SizeF
         Dim defaultFont As New Font("Arial", 18, FontStyle.Bold, GraphicsUnit.Pixel)
-        Dim headerFont As New Font("Arial", 12, FontStyle.Bold, GraphicsUnit.Pixel)
         Dim titleText As String = ""
         Dim myBrush As New SolidBrush(Color.Black)
-        Dim framePen As New Pen(Color.Blue, 2)
         Dim myPicture As Image
 
         ' This load sits outside the Try, so a missing or unreadable file is not handled by this
@@ -319,7 +315,6 @@ Partial Class frmSpectrumGraph
             format.Alignment = StringAlignment.Center
 
             ' Draw the text (title) for this page
-            titleText = titleText
             g.DrawString(titleText, defaultFont, myBrush, rectangle, format)
             format.Dispose()
 
@@ -336,12 +331,10 @@ Partial Class frmSpectrumGraph
             End With
         Finally
             ' The image is disposed here so the file is no longer held open when KillFile deletes
-            ' it after Print(). The fonts, brush and pen are made anew for each page.
+            ' it after Print(). The font and brush are made anew for each page.
             myPicture.Dispose()
             defaultFont.Dispose()
-            headerFont.Dispose()
             myBrush.Dispose()
-            framePen.Dispose()
         End Try
     End Sub
 #End Region
@@ -351,8 +344,7 @@ Partial Class frmSpectrumGraph
 
         Dim strHeader As String = Nothing
         Dim strFooter As String = Nothing
-        Dim strtemp1 As String = Nothing
-        Dim strtemp2 As String = Nothing
+        Dim strFrequency As String = Nothing
 
         Try
             'Perform reporting 
@@ -366,20 +358,20 @@ Partial Class frmSpectrumGraph
             strHeader = strHeader & "     RMS-Value: " & gclsCurrentMeasurement.RMSValue(gintCurrentViewPositionNo, gintCurrentViewBandNo).ToString & "nT"
             strFooter = "Largest signal: " & gclsCurrentMeasurement.HighValue(gintCurrentViewPositionNo, gintCurrentViewBandNo).ToString & "nT"
             If gintCurrentViewBandNo = 1 Then
-                strtemp2 = Format(gclsCurrentMeasurement.FreqHiValue(gintCurrentViewPositionNo, gintCurrentViewBandNo), "0.00") & "Hz"
+                strFrequency = Format(gclsCurrentMeasurement.FreqHiValue(gintCurrentViewPositionNo, gintCurrentViewBandNo), "0.00") & "Hz"
             Else
                 ' Outside band 1 the frequency is divided by 1000 for display, so 15000 is shown
                 ' as "15.00kHz".
-                strtemp2 = Format(gclsCurrentMeasurement.FreqHiValue(gintCurrentViewPositionNo, gintCurrentViewBandNo) / 1000, "0.00") & "kHz"
+                strFrequency = Format(gclsCurrentMeasurement.FreqHiValue(gintCurrentViewPositionNo, gintCurrentViewBandNo) / 1000, "0.00") & "kHz"
             End If
-            strFooter = strFooter & " / " & strtemp2
+            strFooter = strFooter & " / " & strFrequency
             strFooter = strFooter & "     2nd largest signal: " & gclsCurrentMeasurement.SecondValue(gintCurrentViewPositionNo, gintCurrentViewBandNo).ToString & "nT"
             If gintCurrentViewBandNo = 1 Then
-                strtemp2 = Format(gclsCurrentMeasurement.FreqSecondValue(gintCurrentViewPositionNo, gintCurrentViewBandNo), "0.00") & "Hz"
+                strFrequency = Format(gclsCurrentMeasurement.FreqSecondValue(gintCurrentViewPositionNo, gintCurrentViewBandNo), "0.00") & "Hz"
             Else
-                strtemp2 = Format(gclsCurrentMeasurement.FreqSecondValue(gintCurrentViewPositionNo, gintCurrentViewBandNo) / 1000, "0.00") & "kHz"
+                strFrequency = Format(gclsCurrentMeasurement.FreqSecondValue(gintCurrentViewPositionNo, gintCurrentViewBandNo) / 1000, "0.00") & "kHz"
             End If
-            strFooter = strFooter & " / " & strtemp2
+            strFooter = strFooter & " / " & strFrequency
 
             'Add reporting to graph header and footer
             TChart1.Header.Font.Size = TChart1.Axes.Bottom.Labels.Font.Size
@@ -404,12 +396,9 @@ Partial Class frmSpectrumGraph
 
     Friend Sub CreateImageFile(ByVal strFileName As String)
         ' Purpose   : to produce image file and store it for the report
-        Dim intFileStatus As Integer
-
         ' A non-empty result from Dir means the file exists. It is deleted first so the export
         ' always writes a new file.
-        intFileStatus = Len(Dir(strFileName))
-        If intFileStatus > 0 Then
+        If Len(Dir(strFileName)) > 0 Then
             Kill(strFileName)
         End If
 
